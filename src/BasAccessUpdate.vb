@@ -22,7 +22,6 @@ Module BasAccessUpdate
         DoUpgrade = Do2000Conversion()
         ' The wait cursor is reset on both success and error.
         Cursor.Current = Cursors.Default
-        DoUpgrade = True
 Bye:
         Exit Function
 ErrHand:
@@ -220,8 +219,8 @@ ErrHand:
                         'In Access 2003 it apparently gives an error if you give it Zero Length string as False
 
                         If .FindTable(sTable) = False Then
-                            bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") + 1)
-                            bRet = Not (asLine(5).IndexOf("False") + 1)
+                            bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") > -1)
+                            bRet = Not (asLine(5).IndexOf("False") > -1)
                             ' A new table is created with its first column. The loop below then
                             ' finds that column and skips it.
                             .CreateTable(sTable, asLine(0).Trim, ConvTypeENum(Val(asLine(1))), False, Val(asLine(2)))
@@ -231,8 +230,8 @@ ErrHand:
                     While Not oScript.EndOfStream And sLine > ""
                         'This time get the field definitions for both existing and new tables
                         If .FindColumn(sTable, asLine(0).Trim) = False Then
-                            bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") + 1)
-                            bRet = Not (asLine(5).IndexOf("False") + 1)
+                            bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") > -1)
+                            bRet = Not (asLine(5).IndexOf("False") > -1)
                             .CreateColumn(sTable, asLine(0).Trim, ConvTypeENum(Val(asLine(1))), bAllowZeroLengthStrings, _
                                                  bRet, Val(asLine(2)), asLine(3).Trim)
                         End If
