@@ -283,13 +283,14 @@ Namespace ADOX
 
         Friend Function Definition() As String
             Dim sType As String = DeclaredType
+            Dim sDefault As String = DefaultValue
             If sType Is Nothing Then
                 sType = [Enum].GetName(GetType(DataTypeEnum), Type)
                 sType = If(sType Is Nothing, "NUMERIC", sType.Substring(2)) & If(DefinedSize > 0, "(" & DefinedSize & ")", "")
-                If Type = DataTypeEnum.adBoolean Then DefaultValue = "0"
+                If Type = DataTypeEnum.adBoolean Then sDefault = "0"
             End If
             Return Quote(Name) & " " & sType & If((Attributes And ColumnAttributesEnum.adColNullable) = 0, " NOT NULL", "") &
-                If(DefaultValue Is Nothing, "", " DEFAULT " & DefaultValue)
+                If(sDefault Is Nothing, "", " DEFAULT " & sDefault)
         End Function
 
     End Class
