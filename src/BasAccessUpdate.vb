@@ -54,13 +54,13 @@ ErrHand:
             FrmAccessUpdate.Boldlabel(2)
             ' This must run before the version check below, because it reads sDBUpdateVersion from
             ' the queries script.
-            ReCreateAllQueries()
+            If Not ReCreateAllQueries() Then GoTo Failed
             FrmAccessUpdate.Boldlabel(4)
             FrmAccessUpdate.Boldlabel(5)
             FrmAccessUpdate.Boldlabel(6)
             FrmAccessUpdate.Boldlabel(7)
             .RemoveTable("ImportDynamicFieldsTable")
-            CreateNewTables()
+            If Not CreateNewTables() Then GoTo Failed
             oRS = New ADODB.Recordset
             sSQL = "Select ID, Version From Version where ID = (Select max(ID) From Version)"
             ' Option 1 is adCmdText: the source is SQL text.
@@ -116,6 +116,8 @@ Bye:
 ErrHand:
         Do2000Conversion = False
         MessageBox.Show(Err.Description, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+Failed:
+        If logFile IsNot Nothing Then closeLogFile()
         Exit Function
         Resume Next
     End Function
@@ -163,7 +165,7 @@ ErrHand:
                     sQuery = ""
                     'read in query if there are no more queries then it is at the next table name
                     sLine = oScript.ReadLine 'get first line of query
-                    While Not oScript.EndOfStream And Not sLine.Contains("---")
+                    While sLine IsNot Nothing AndAlso Not sLine.Contains("---")
                         sQuery = sQuery & " " & sLine & vbCrLf
                         sLine = oScript.ReadLine
                     End While
@@ -176,6 +178,7 @@ ErrHand:
 
         Return True
 ErrHand:
+        MessageBox.Show(Err.Description, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         Return False
     End Function
 
@@ -265,7 +268,7 @@ ErrHand:
                                             If asLine.GetUpperBound(0) > 3 Then
                                                 oColl.Add(asLine(1).Trim)
                                                 If asLine(4).Trim <> "<>" Then
-                                                    oColl.Add(asLine(4))
+                                                    oColl.Add(asLine(4).Trim)
                                                 End If
                                                 'only create each index once
                                                 If sIndexName <> asLine(0).Trim Then
@@ -275,7 +278,7 @@ ErrHand:
                                                 oColl.Add(asLine(1).Trim)
                                                 'only create each index once
                                                 If sIndexName <> asLine(0).Trim Then
-                                                    .CreateIndex(sTable, oColl, asLine(0).Trim, asLine(3).Trim = "True")
+                                                    .CreateIndex(sTable, oColl, asLine(0).Trim, asLine.GetUpperBound(0) > 2 AndAlso asLine(3).Trim = "True")
                                                 End If
                                             End If
                                         End If
@@ -324,8 +327,10 @@ ErrHand:
         Select Case typeval
             Case 1 'TypeBoolean
                 Return ADOX.DataTypeEnum.adBoolean
-            Case 2, 3 'TypeByte, TypeInteger
+            Case 2 'TypeByte
                 Return ADOX.DataTypeEnum.adUnsignedTinyInt
+            Case 3 'TypeInteger
+                Return ADOX.DataTypeEnum.adSmallInt
             Case 4, 4 'TypeLong
                 Return ADOX.DataTypeEnum.adInteger
             Case 5 'TypeCurrency

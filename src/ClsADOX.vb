@@ -210,7 +210,7 @@ CIErr:
 		Resume CIExit
 	End Sub
 	
-	Public Sub AddRelationship(ByVal asTableName As String, ByVal asFieldName As String, ByVal asNextTable As String, ByVal asNextField As String, ByVal abcscadedel As Boolean, Optional ByVal asidxname As String = "")
+	Public Sub AddRelationship(ByVal asTableName As String, ByVal asFieldName As String, ByVal asNextTable As String, ByVal asNextField As String, ByVal abcscadedel As Boolean, Optional ByVal asidxname As String = "", Optional ByVal abRetry As Boolean = True)
 		'Create a new relationship (actually creating a new Key associated with each table
 		'that are effectively the primary key in the next table and the foreign key in this)
 		Dim objKey As ADOX.Key
@@ -237,9 +237,9 @@ ARErr:
 		logFile.WriteLine("Failed to Add Relationship - " & asFieldName & ",  Error: " & Err.Number & " " & Err.Description)
 		' For this error code only, rows with no match in the related table are deleted and the
 		' relationship is tried once more. Any other error is only logged.
-		If Err.Number = -2147467259 Then
+		If Err.Number = -2147467259 And abRetry Then
 			CleanUpInvalidRows(asTableName, asFieldName, asNextTable, asNextField)
-			AddRelationship(asTableName, asFieldName, asNextTable, asNextField, abcscadedel, asidxname)
+			AddRelationship(asTableName, asFieldName, asNextTable, asNextField, abcscadedel, asidxname, False)
 		End If
 		' The retry handles its own errors, so this call ends here either way.
 		Resume ARExit
@@ -254,7 +254,7 @@ ARErr:
 		Dim sSQL As String
 		' tablename is the table to be updated.  nexttable is the related table of the relationship
 		' fieldname is the field to be updated from the table, nextfield is the related field of the relationship
-		sSQL = "DELETE FROM [" & asTableName & "] WHERE " & asFieldName & " NOT IN (SELECT " & asNextField & " FROM [" & asNextTable & "])"
+		sSQL = "DELETE FROM [" & asTableName & "] WHERE [" & asFieldName & "] NOT IN (SELECT [" & asNextField & "] FROM [" & asNextTable & "])"
 		GobjConn.Execute(sSQL)
 	End Sub
 	
@@ -269,7 +269,7 @@ ARErr:
 			' Temporary (~tmp) and system (msys) tables are skipped by prefix, compared in lower
 			' case.
 			If Not (sName.StartsWith("~tmp") Or sName.StartsWith("msys")) Then
-				For Each objkey In objtable.Keys
+				For Each objkey In objtable.Keys.Cast(Of ADOX.Key)().ToList()
 					If objkey.Type = ADOX.KeyTypeEnum.adKeyForeign Then
 						logFile.WriteLine("Deleting foreign key - " & objkey.Name & " - from table - " & objtable.Name)
 						objtable.Keys.Delete(objkey.Name)
@@ -291,10 +291,10 @@ RARErr:
 		Dim objProc As ADOX.Procedure
 		Dim objQuery As ADOX.View
 		On Error GoTo RAQErr
-		For Each objProc In objCat.Procedures
+		For Each objProc In objCat.Procedures.Cast(Of ADOX.Procedure)().ToList()
 			DeleteQuery(objProc.Name)
 		Next objProc
-		For Each objQuery In objCat.Views
+		For Each objQuery In objCat.Views.Cast(Of ADOX.View)().ToList()
 			DeleteQuery(objQuery.Name)
 		Next objQuery
 		' Refreshing lets later lookups see the deletions.

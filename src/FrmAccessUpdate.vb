@@ -73,6 +73,7 @@ Friend Class FrmAccessUpdate
         ' precedence at the check below.
         Settings.Load()
 
+        If GobjConn IsNot Nothing AndAlso GobjConn.State = ADODB.ObjectStateEnum.adStateOpen Then GobjConn.Close()
         GobjConn = New ADODB.Connection
         With GobjConn
             .CursorLocation = ADODB.CursorLocationEnum.adUseClient

@@ -26,6 +26,11 @@ Namespace ADODB
         adCmdText = 1
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
 
         Public Property CursorLocation As CursorLocationEnum
@@ -41,6 +46,16 @@ Namespace ADODB
             Sqlite.Open()
             ' Relationships are enforced, as Jet does. Renames leave saved queries as they are.
             Execute("PRAGMA foreign_keys = ON; PRAGMA legacy_alter_table = ON")
+        End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(Sqlite IsNot Nothing AndAlso Sqlite.State = Data.ConnectionState.Open, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
+
+        Public Sub Close()
+            Sqlite.Close()
         End Sub
 
         Public Sub Execute(ByVal CommandText As String)

@@ -19,6 +19,7 @@
 Namespace ADOX
 
     Public Enum DataTypeEnum
+        adSmallInt = 2
         adInteger = 3
         adSingle = 4
         adDouble = 5
@@ -76,7 +77,8 @@ Namespace ADOX
     End Module
 
     ''' <summary>
-    ''' Named items. For Each goes over a copy, so a loop may delete items as it goes.
+    ''' Named items. For Each walks them by position, as ADO does: an item deleted inside the loop
+    ''' moves the later ones down, and the next one is passed over.
     ''' </summary>
     Public Class NamedItems(Of T)
         Implements IEnumerable
@@ -111,15 +113,20 @@ Namespace ADOX
 
         Public Sub Delete(ByVal Name As String)
             Drop(Item(Name))
+            Load()
         End Sub
 
         Public Sub Refresh()
             Load()
         End Sub
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Public Iterator Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Load()
-            Return List.ToArray().GetEnumerator()
+            Dim i As Integer = 0
+            While i < List.Count
+                Yield List(i)
+                i += 1
+            End While
         End Function
 
     End Class

@@ -65,18 +65,19 @@ Public Class ClsADOXTests
     End Sub
 
     <Fact>
-    Public Sub AddRelationship_DeletesRowsThatBreakIt_AndRemoveAllRelationshipsDropsIt()
-        Open("CREATE TABLE User_ (ID INTEGER PRIMARY KEY)", "INSERT INTO User_ VALUES (1)",
-             "CREATE TABLE Farm (ID INTEGER PRIMARY KEY, UserID INTEGER)", "CREATE INDEX [Farm.idxUserID] ON Farm (UserID)",
-             "INSERT INTO Farm VALUES (1, 1), (2, 99), (3, NULL)")
+    Public Sub AddRelationship_DeletesRowsThatBreakIt_AndRemoveAllRelationshipsDropsEachOne()
+        Open("CREATE TABLE User_ (ID INTEGER PRIMARY KEY)", "INSERT INTO User_ VALUES (1)", "CREATE TABLE Group_ (ID INTEGER PRIMARY KEY)",
+             "CREATE TABLE Farm (ID INTEGER PRIMARY KEY, UserID INTEGER, GroupID INTEGER)", "CREATE INDEX [Farm.idxUserID] ON Farm (UserID)",
+             "INSERT INTO Farm VALUES (1, 1, NULL), (2, 99, NULL), (3, NULL, NULL)")
 
         mADOX.AddRelationship("Farm", "UserID", "User_", "ID", True, "")
 
-        Assert.Equal("1,3", Query("SELECT group_concat(ID) FROM Farm"))
+        Assert.Equal("1,3", Query("SELECT group_concat(ID) FROM (SELECT ID FROM Farm ORDER BY ID)"))
         Assert.Equal("User_.ID", Query("SELECT ""table"" || '.' || ""to"" FROM pragma_foreign_key_list('Farm')"))
         Assert.Equal("Farm.idxUserID", Query("SELECT group_concat(name) FROM sqlite_master WHERE type = 'index'"))
         mConn.Execute("DELETE FROM User_")
         Assert.Equal("3", Query("SELECT group_concat(ID) FROM Farm"))
+        mADOX.AddRelationship("Farm", "GroupID", "Group_", "ID", True, "")
 
         mADOX.RemoveAllRelationships()
 
@@ -84,14 +85,30 @@ Public Class ClsADOXTests
     End Sub
 
     <Fact>
-    Public Sub CreateQuery_ReplacesTheQuery_AndDeleteQueryRemovesIt()
+    Public Sub AddRelationship_TriesOnlyOnceMore()
+        ' The Null in Grp.Code makes NOT IN match no row, so the clean-up deletes nothing.
+        Open("CREATE TABLE Grp (Code TEXT PRIMARY KEY)", "INSERT INTO Grp VALUES ('a'), (NULL)",
+             "CREATE TABLE Farm (ID INTEGER PRIMARY KEY, Code TEXT)", "INSERT INTO Farm VALUES (1, 'a'), (2, 'b')")
+
+        mADOX.AddRelationship("Farm", "Code", "Grp", "Code", True, "")
+
+        Assert.Equal("1,2", Query("SELECT group_concat(ID) FROM Farm"))
+        Assert.Equal("0", Query("SELECT count(*) FROM pragma_foreign_key_list('Farm')"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateQuery_ReplacesTheQuery_AndDeleteQueryAndRemoveAllQueriesRemoveThem()
         Open("CREATE TABLE Farm (ID INTEGER)", "INSERT INTO Farm VALUES (7)")
 
         mADOX.CreateQuery("qryFarm", "SELECT 1 AS n", True)
         mADOX.CreateQuery("qryFarm", "SELECT ID AS n FROM Farm", True)
+        mADOX.CreateQuery("qryTwo", "SELECT 2 AS n", True)
+        mADOX.CreateQuery("qryThree", "SELECT 3 AS n", True)
         Assert.Equal("7", Query("SELECT n FROM qryFarm"))
 
         mADOX.DeleteQuery("qryFarm")
+        Assert.Equal("2", Query("SELECT count(*) FROM sqlite_master WHERE type = 'view'"))
+        mADOX.RemoveAllQueries()
         Assert.Equal("0", Query("SELECT count(*) FROM sqlite_master WHERE type = 'view'"))
     End Sub
 

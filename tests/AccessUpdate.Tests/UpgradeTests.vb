@@ -9,9 +9,9 @@ Public Class UpgradeTests
     Private ReadOnly mShipped As New Dictionary(Of String, String)
     Private mConn As ADODB.Connection
 
-    Private Shared ReadOnly QueriesScript As String() = {"Queries", "2.0", "", "---", "NewQuery", "Text", "SELECT ID", "FROM Farm", "---"}
+    Private Shared ReadOnly QueriesScript As String() = {"Queries", "2.0", "", "---", "NewQuery", "Text", "SELECT ID", "FROM Farm"}
     Private Shared ReadOnly TablesScript As String() = {"",
-        "---", "Farm", "", "", "", "ID,4,0,,False,True", "Notes,10,50,,True,False", "",
+        "---", "Farm", "", "", "", "ID,4,0,,False,True", "Notes,10,50,,True,False", "Head,3,0,,False,False", "******", "", "", "idxNotes,Notes", "",
         "---", "Year", "", "", "", "ID,4,0,,False,True", "FarmID,4,0,,False,False", "******", "", "", "idxFarmID,FarmID,x,False,<>", ""}
 
     Public Sub New()
@@ -60,12 +60,15 @@ Public Class UpgradeTests
         Assert.Equal("NewQuery", Query("SELECT group_concat(name) FROM sqlite_master WHERE type = 'view'"))
         Assert.Equal("ID", Query("SELECT name FROM pragma_table_info('Year') WHERE pk = 1"))
         Assert.Equal("FarmID", Query("SELECT name FROM pragma_index_info('Year.idxFarmID')"))
+        Assert.Equal("Notes", Query("SELECT name FROM pragma_index_info('Farm.idxNotes')"))
+        Assert.Equal("SmallInt", Query("SELECT type FROM pragma_table_info('Farm') WHERE name = 'Head'"))
         mConn.Execute("INSERT INTO Farm (ID, UserID, Notes) VALUES (3, 1, NULL)")
         Assert.Equal("Farm,Picklist,PicklistHeader,User_,Version,Year,zsysSynchModifications",
                      Query("SELECT group_concat(name) FROM (SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY name)"))
         Assert.Equal("15|2.0", Query("SELECT ID || '|' || Version FROM Version WHERE ID = (SELECT max(ID) FROM Version)"))
         Assert.Equal("Farm", Query("SELECT group_concat(TableName) FROM zsysSynchModifications"))
         Assert.Equal("1,3", Query("SELECT group_concat(ID) FROM Farm"))
+        Assert.Equal("1,3", Query("SELECT group_concat(ID) FROM (SELECT ID FROM NewQuery ORDER BY ID)"))
         Assert.Equal("User_.ID", Query("SELECT ""table"" || '.' || ""to"" FROM pragma_foreign_key_list('Farm')"))
         Assert.Equal("Farm.ID", Query("SELECT ""table"" || '.' || ""to"" FROM pragma_foreign_key_list('Year')"))
         Dim sLog As String = File.ReadAllText(RedSkyCommon.ClsGlobal.GetAppDataPath() & "DBUpdate.txt")
@@ -76,10 +79,14 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
-    Public Sub Upgrade_WithoutAVersionTable_Fails()
+    Public Sub Upgrade_FailsWithoutAVersionTable_OrWithoutTheQueriesScript()
         NewDatabase(mConn, "CREATE TABLE Farm (ID INTEGER PRIMARY KEY, UserID INTEGER)")
-
         Assert.False(Upgrade())
+
+        NewDatabase(mConn, "CREATE TABLE Version (ID INTEGER PRIMARY KEY, Version TEXT, Comments TEXT)", "INSERT INTO Version VALUES (14, '1.0', 'old')")
+        File.Delete(Path.Combine(mFolder, "RedSkyQueries.txt"))
+        Assert.False(Upgrade())
+        Assert.Equal("1", Query("SELECT count(*) FROM Version"))
     End Sub
 
 End Class
