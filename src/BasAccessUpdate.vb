@@ -185,7 +185,7 @@ ErrHand:
     Public Function CreateNewTables() As Boolean
         Dim sTable As String
         Dim asLine() As String
-        Dim bRet As Boolean
+        Dim bRequired As Boolean
         Dim bAllowZeroLengthStrings As Boolean
         Dim sLine As String
         Dim oScript As RedSkyCommon.ClsScripting
@@ -223,7 +223,7 @@ ErrHand:
 
                         If .FindTable(sTable) = False Then
                             bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") > -1)
-                            bRet = Not (asLine(5).IndexOf("False") > -1)
+                            bRequired = Not (asLine(5).IndexOf("False") > -1)
                             ' A new table is created with its first column. The loop below then
                             ' finds that column and skips it.
                             .CreateTable(sTable, asLine(0).Trim, ConvTypeENum(Val(asLine(1))), False, Val(asLine(2)))
@@ -234,9 +234,9 @@ ErrHand:
                         'This time get the field definitions for both existing and new tables
                         If .FindColumn(sTable, asLine(0).Trim) = False Then
                             bAllowZeroLengthStrings = Not (asLine(4).IndexOf("False") > -1)
-                            bRet = Not (asLine(5).IndexOf("False") > -1)
+                            bRequired = Not (asLine(5).IndexOf("False") > -1)
                             .CreateColumn(sTable, asLine(0).Trim, ConvTypeENum(Val(asLine(1))), bAllowZeroLengthStrings, _
-                                                 bRet, Val(asLine(2)), asLine(3).Trim)
+                                                 bRequired, Val(asLine(2)), asLine(3).Trim)
                         End If
                         'Access 2003 if you give it zero length strings as false give an error
                         'as you can not use zero length strings as default values 

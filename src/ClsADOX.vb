@@ -210,7 +210,7 @@ CIErr:
 		Resume CIExit
 	End Sub
 	
-	Public Sub AddRelationship(ByVal asTableName As String, ByVal asFieldName As String, ByVal asNextTable As String, ByVal asNextField As String, ByVal abcscadedel As Boolean, Optional ByVal asidxname As String = "", Optional ByVal abRetry As Boolean = True)
+	Public Sub AddRelationship(ByVal asTableName As String, ByVal asFieldName As String, ByVal asNextTable As String, ByVal asNextField As String, ByVal abCascadeDelete As Boolean, Optional ByVal asidxname As String = "", Optional ByVal abRetry As Boolean = True)
 		'Create a new relationship (actually creating a new Key associated with each table
 		'that are effectively the primary key in the next table and the foreign key in this)
 		Dim objKey As ADOX.Key
@@ -226,7 +226,7 @@ CIErr:
 		End If
 		objKey.Type = ADOX.KeyTypeEnum.adKeyForeign
 		objKey.RelatedTable = asNextTable
-		If abcscadedel Then objKey.DeleteRule = ADOX.RuleEnum.adRICascade
+		If abCascadeDelete Then objKey.DeleteRule = ADOX.RuleEnum.adRICascade
 		objKey.Columns.Append(asFieldName)
 		objKey.Columns.Item(asFieldName).RelatedColumn = asNextField
 		objtable.Keys.Append(objKey)
@@ -239,7 +239,7 @@ ARErr:
 		' relationship is tried once more. Any other error is only logged.
 		If Err.Number = -2147467259 And abRetry Then
 			CleanUpInvalidRows(asTableName, asFieldName, asNextTable, asNextField)
-			AddRelationship(asTableName, asFieldName, asNextTable, asNextField, abcscadedel, asidxname, False)
+			AddRelationship(asTableName, asFieldName, asNextTable, asNextField, abCascadeDelete, asidxname, False)
 		End If
 		' The retry handles its own errors, so this call ends here either way.
 		Resume ARExit
