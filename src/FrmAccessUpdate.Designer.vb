@@ -20,7 +20,7 @@ Partial Friend Class FrmAccessUpdate
 	Private WithEvents _Picture1_6 As System.Windows.Forms.PictureBox
 	Private WithEvents _Picture1_5 As System.Windows.Forms.PictureBox
 	Private WithEvents _Picture1_4 As System.Windows.Forms.PictureBox
-	Public WithEvents CmdCancel As System.Windows.Forms.Button
+	Public WithEvents CmdUpdate As System.Windows.Forms.Button
 	Private WithEvents _Picture1_0 As System.Windows.Forms.PictureBox
 	Private WithEvents _Picture1_1 As System.Windows.Forms.PictureBox
 	Private WithEvents _Picture1_2 As System.Windows.Forms.PictureBox
@@ -52,7 +52,7 @@ Partial Friend Class FrmAccessUpdate
         Me._Picture1_6 = New System.Windows.Forms.PictureBox
         Me._Picture1_5 = New System.Windows.Forms.PictureBox
         Me._Picture1_4 = New System.Windows.Forms.PictureBox
-        Me.CmdCancel = New System.Windows.Forms.Button
+        Me.CmdUpdate = New System.Windows.Forms.Button
         Me._Picture1_0 = New System.Windows.Forms.PictureBox
         Me._Picture1_1 = New System.Windows.Forms.PictureBox
         Me._Picture1_2 = New System.Windows.Forms.PictureBox
@@ -177,14 +177,14 @@ Partial Friend Class FrmAccessUpdate
         Me._Picture1_4.TabIndex = 10
         Me._Picture1_4.TabStop = False
         '
-        'CmdCancel
+        'CmdUpdate
         '
-        Me.CmdCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CmdCancel.Location = New System.Drawing.Point(303, 332)
-        Me.CmdCancel.Name = "CmdCancel"
-        Me.CmdCancel.Size = New System.Drawing.Size(96, 26)
-        Me.CmdCancel.TabIndex = 5
-        Me.CmdCancel.Text = "Update!.."
+        Me.CmdUpdate.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CmdUpdate.Location = New System.Drawing.Point(303, 332)
+        Me.CmdUpdate.Name = "CmdUpdate"
+        Me.CmdUpdate.Size = New System.Drawing.Size(96, 26)
+        Me.CmdUpdate.TabIndex = 5
+        Me.CmdUpdate.Text = "Update!.."
         '
         '_Picture1_0
         '
@@ -334,7 +334,7 @@ Partial Friend Class FrmAccessUpdate
         '
         'FrmAccessUpdate
         '
-        Me.AcceptButton = Me.CmdCancel
+        Me.AcceptButton = Me.CmdUpdate
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.CancelButton = Me.CmdClose
         Me.ClientSize = New System.Drawing.Size(411, 390)
@@ -347,7 +347,7 @@ Partial Friend Class FrmAccessUpdate
         Me.Controls.Add(Me._Picture1_6)
         Me.Controls.Add(Me._Picture1_5)
         Me.Controls.Add(Me._Picture1_4)
-        Me.Controls.Add(Me.CmdCancel)
+        Me.Controls.Add(Me.CmdUpdate)
         Me.Controls.Add(Me._Picture1_0)
         Me.Controls.Add(Me._Picture1_1)
         Me.Controls.Add(Me._Picture1_2)

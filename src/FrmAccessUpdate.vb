@@ -195,7 +195,7 @@ ErrLabel:
         Refresh()
     End Sub
 
-	Private Sub CmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdCancel.Click
+	Private Sub CmdUpdate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdUpdate.Click
 		
 		' Both text files must exist in the application folder before DoUpgrade is attempted.
 		If IO.File.Exists(My.Application.Info.DirectoryPath & "\RedSkyTables.txt") = False Then
@@ -295,7 +295,7 @@ ErrLabel:
         If Microsoft.VisualBasic.Command.Contains("immediate") Then
             Me.Show()
             System.Windows.Forms.Application.DoEvents()
-            CmdCancel_Click(CmdCancel, New System.EventArgs)
+            CmdUpdate_Click(CmdUpdate, New System.EventArgs)
         End If
 ExitHere:
 		Me.Cursor = System.Windows.Forms.Cursors.Default
