@@ -63,8 +63,7 @@ ErrHand:
             If Not CreateNewTables() Then GoTo Failed
             oRS = New ADODB.Recordset
             sSQL = "Select ID, Version From Version where ID = (Select max(ID) From Version)"
-            ' Option 1 is adCmdText: the source is SQL text.
-            oRS.Open(sSQL, GobjConn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockBatchOptimistic, 1)
+            oRS.Open(sSQL, GobjConn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockBatchOptimistic, CommandTypeEnum.adCmdText)
             ' A row is added only when the newest stored version differs from the script version.
             ' An empty Version table adds no row.
             If (Not oRS.EOF) AndAlso oRS.Fields(1).Value <> sDBUpdateVersion Then
@@ -331,7 +330,7 @@ ErrHand:
                 Return ADOX.DataTypeEnum.adUnsignedTinyInt
             Case 3 'TypeInteger
                 Return ADOX.DataTypeEnum.adSmallInt
-            Case 4, 4 'TypeLong
+            Case 4 'TypeLong
                 Return ADOX.DataTypeEnum.adInteger
             Case 5 'TypeCurrency
                 Return ADOX.DataTypeEnum.adCurrency
