@@ -243,7 +243,7 @@ ErrHand:
                         sLine = oScript.ReadLine
                         ' Lines without "**" are further column definitions. A "**" line starts
                         ' the index section for this table.
-                        If (sLine.IndexOf("**") + 1) = 0 Then
+                        If sLine.IndexOf("**") < 0 Then
                             asLine = sLine.Split(New Char() {","c})
                         Else
                             sIndexName = ""

@@ -26,7 +26,6 @@ Friend Class ClsADOX
 		objCat.ActiveConnection = aobjconn
 		'Refresh the tables
 		objCat.Tables.Refresh()
-		objsch = New ADODB.Recordset
 		objsch = aobjconn.OpenSchema(ADODB.SchemaEnum.adSchemaForeignKeys)
 		objsch.Close()
 	End Sub

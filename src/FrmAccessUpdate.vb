@@ -230,13 +230,11 @@ ErrLabel:
 	
 	Private Sub CmdLocationDB_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdLocationDB.Click
 		Dim loc As OpenFileDialog
-		Dim stemp As String
 		Dim sPath As String
         Dim sFileName As String
         Dim sDatabase As String
         On Error GoTo ErrLabel
         loc = New OpenFileDialog
-        stemp = "Microsoft Access (.mdb)|*.mdb"
         ' This splits the path after the last backslash. For example, "C:\Data\RedSky.mdb" gives
         ' the folder "C:\Data\" and the file "RedSky.mdb". With no backslash, the folder is "" and
         ' the file is the whole text.
@@ -245,7 +243,7 @@ ErrLabel:
         sDatabase = TxtDatabase.Text
         With loc
             .Title = "Select Database"
-            .Filter = stemp
+            .Filter = "Microsoft Access (.mdb)|*.mdb"
             .InitialDirectory = sPath
             .FileName = sFileName
 
