@@ -130,10 +130,10 @@ CCErr:
 	End Sub
 	
 	''' <summary>
-	''' asFieldName is a 1-based Collection of column names. For a primary key, only its first item
+	''' acolFieldNames is a 1-based Collection of column names. For a primary key, only its first item
 	''' is used.
 	''' </summary>
-	Public Sub CreateIndex(ByVal asTableName As String, ByVal asFieldName As Collection, ByVal asIndexName As String, ByVal abPrimaryKey As Boolean)
+	Public Sub CreateIndex(ByVal asTableName As String, ByVal acolFieldNames As Collection, ByVal asIndexName As String, ByVal abPrimaryKey As Boolean)
 
 		On Error GoTo CIErr
 		
@@ -166,26 +166,26 @@ CCErr:
 				bFound = False
 			End If
 			col = New ADOX.Column
-			col.Name = asFieldName.Item(1)
+			col.Name = acolFieldNames.Item(1)
 			objindex.Columns.Append(col.Name)
 			objindex.PrimaryKey = True
 		Else
 			If bFound Then
-				For i As Integer = 1 To asFieldName.Count
+				For i As Integer = 1 To acolFieldNames.Count
 					bFoundCol = False
 					For Each col In objtable.Indexes(idx.Name).Columns
-						If col.Name = CStr(asFieldName.Item(i)) Then
+						If col.Name = CStr(acolFieldNames.Item(i)) Then
 							bFoundCol = True
 							Exit For
 						End If
 					Next
-					If Not bFoundCol Then objindex.Columns.Append(asFieldName.Item(i))
+					If Not bFoundCol Then objindex.Columns.Append(acolFieldNames.Item(i))
 				Next
 			Else
 				objindex.Name = asIndexName
-				For i As Integer = 1 To asFieldName.Count
+				For i As Integer = 1 To acolFieldNames.Count
 					col = New ADOX.Column
-					col.Name = asFieldName.Item(i)
+					col.Name = acolFieldNames.Item(i)
 					objindex.Columns.Append(col)
 				Next
 				' Rows whose indexed columns are Null are still allowed in the table.
